@@ -110,6 +110,7 @@ Public Class TCUpdateHelper
     Private Sub GetDetails()
         Dim s As Stream
         Dim wRequest As HttpWebRequest = HttpWebRequest.Create(strDetailLocation)
+        wRequest.Credentials = New NetworkCredential(strUserName, strPassword)
         Dim wResponse As HttpWebResponse = wRequest.GetResponse()
 
         s = wResponse.GetResponseStream()

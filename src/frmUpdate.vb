@@ -18,6 +18,7 @@ Public Class frmUpdate
 
             'create our web request and response objects
             Dim wRequest As Net.HttpWebRequest = Net.HttpWebRequest.Create(TCU.SourceLocation)
+            wRequest.Credentials = New Net.NetworkCredential(TCU.UserName, TCU.Password)
             Dim wResponse As Net.HttpWebResponse = wRequest.GetResponse()
 
             strmResponse = wResponse.GetResponseStream()
@@ -87,6 +88,7 @@ Public Class frmUpdate
         Me.Label1.Text = TCU.LabelCaption
         Me.lvDetails.Columns.Item(0).Width = Me.lvDetails.Width
         Me.lvDetails.View = View.Details
+        If TCU.UpdateXML = "" Then Exit Sub
 
         Dim MS As New IO.MemoryStream(System.Text.ASCIIEncoding.ASCII.GetBytes(TCU.UpdateXML))
         Dim sr As New IO.StreamReader(MS)

@@ -117,6 +117,7 @@ Public Class TCUpdateHelper
         Dim sr As New StreamReader(s)
 
         strUpdateXML = sr.ReadToEnd
+        sr.Close()
 
     End Sub
 

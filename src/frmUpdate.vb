@@ -27,6 +27,15 @@ Public Class frmUpdate
                 'get the file size from the web response
                 TCU.FileSize = wResponse.ContentLength
             End If
+            If TCU.FileSize < 0 Then
+                'the server sent no length (chunked reply): read the whole reply first to learn it
+                Dim msResponse As New MemoryStream()
+                strmResponse.CopyTo(msResponse)
+                strmResponse.Close()
+                msResponse.Position = 0
+                strmResponse = msResponse
+                TCU.FileSize = msResponse.Length
+            End If
 
             'create a byte holding array to store the file's bytes as we download
             Dim bBuffer(TCU.FileSize) As Byte
@@ -62,6 +71,11 @@ Public Class frmUpdate
                 'decrement the total buffer size by the number of bytes
                 iBytesToRead -= iBytesRead
             Loop
+            If CancelDownload = True Then
+                'cancelled: leave the destination file as it was
+                strmResponse.Close()
+                Exit Sub
+            End If
 
             P1.Value = P1.Maximum
 
@@ -90,7 +104,7 @@ Public Class frmUpdate
         Me.lvDetails.View = View.Details
         If TCU.UpdateXML = "" Then Exit Sub
 
-        Dim MS As New IO.MemoryStream(System.Text.ASCIIEncoding.ASCII.GetBytes(TCU.UpdateXML))
+        Dim MS As New IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(TCU.UpdateXML))
         Dim sr As New IO.StreamReader(MS)
         Dim settings As New System.Xml.XmlReaderSettings()
         settings.CloseInput = True

@@ -30,11 +30,15 @@ Public Class TCUpdateHelperTests
                             body = Text.Encoding.ASCII.GetBytes(Details)
                         ElseIf context.Request.Url.AbsolutePath = "/update.bin" Then
                             body = UpdateFile
+                        ElseIf context.Request.Url.AbsolutePath = "/chunked.bin" Then
+                            'the same file without a content length
+                            body = UpdateFile
+                            context.Response.SendChunked = True
                         Else
                             context.Response.StatusCode = 404
                         End If
                         If body IsNot Nothing Then
-                            context.Response.ContentLength64 = body.Length
+                            If Not context.Response.SendChunked Then context.Response.ContentLength64 = body.Length
                             context.Response.OutputStream.Write(body, 0, body.Length)
                         End If
                         context.Response.Close()
@@ -83,10 +87,11 @@ Public Class TCUpdateHelperTests
         End Try
     End Function
 
-    <Fact>
-    Public Sub ShowsReleasedDetailsDownloadsAndInstalls()
+    <Theory, InlineData("update.bin"), InlineData("chunked.bin")>
+    Public Sub ShowsReleasedDetailsDownloadsAndInstalls(source As String)
         Using listener As HttpListener = StartServer()
             Dim helper As TCUpdateHelper = NewHelper(listener, "secret")
+            helper.SourceLocation = listener.Prefixes.First() & source
             Dim caption As String = "", label As String = "", rows As String() = {}, progress As String = "", button As String = ""
             Dim result As Boolean = GetUpdateDriven(helper,
                 Sub(dialog)

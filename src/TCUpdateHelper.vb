@@ -12,8 +12,8 @@ Public Class TCUpdateHelper
     Private strLabelCaption As String = "Press the Download button when you are ready to begin the update"
     Private strUpdateDetails(-1) As String
     Private strUpdateXML As String = ""
-    Private strMyVersion As Version
-    Private strReleasedVersion As Version
+    Private verMyVersion As Version
+    Private verReleasedVersion As Version
 
     Public Property UserName() As String
         Get
@@ -138,19 +138,19 @@ Public Class TCUpdateHelper
 
     Public Property MyVersion() As Version
         Get
-            Return strMyVersion
+            Return verMyVersion
         End Get
         Set(ByVal value As Version)
-            strMyVersion = value
+            verMyVersion = value
         End Set
     End Property
 
     Public Property ReleasedVersion() As Version
         Get
-            Return strReleasedVersion
+            Return verReleasedVersion
         End Get
         Set(ByVal value As Version)
-            strReleasedVersion = value
+            verReleasedVersion = value
         End Set
     End Property
 End Class

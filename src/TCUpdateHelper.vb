@@ -108,13 +108,11 @@ Public Class TCUpdateHelper
     End Function
 
     Private Sub GetDetails()
-        Dim s As Stream
         Dim wRequest As HttpWebRequest = HttpWebRequest.Create(strDetailLocation)
         wRequest.Credentials = New NetworkCredential(strUserName, strPassword)
         Dim wResponse As HttpWebResponse = wRequest.GetResponse()
 
-        s = wResponse.GetResponseStream()
-        Dim sr As New StreamReader(s)
+        Dim sr As New StreamReader(wResponse.GetResponseStream())
 
         strUpdateXML = sr.ReadToEnd
         sr.Close()

@@ -60,7 +60,7 @@ Public Class frmUpdate
                     P1.Value = P1.Maximum
                 End If
                 System.Windows.Forms.Application.DoEvents()
-                Me.Label2.Text = "Download Progress: " & Math.Round(CDbl(P1.Value / P1.Maximum * 100)) & "%   (" & P1.Value & " bytes of " & P1.Maximum & " bytes completed)"
+                Me.Label2.Text = "Download Progress: " & Math.Round(P1.Value / P1.Maximum * 100) & "%   (" & P1.Value & " bytes of " & P1.Maximum & " bytes completed)"
                 'if there are no bytes to read, then  our download is complete
                 If iBytesRead = 0 Or CancelDownload = True Then
                     Exit Do
@@ -105,7 +105,6 @@ Public Class frmUpdate
         If TCU.UpdateXML = "" Then Exit Sub
 
         Dim MS As New IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(TCU.UpdateXML))
-        Dim sr As New IO.StreamReader(MS)
         Dim settings As New System.Xml.XmlReaderSettings()
         settings.CloseInput = True
         settings.IgnoreComments = True
